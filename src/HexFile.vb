@@ -71,6 +71,9 @@ Public Class HexFile
             LoadStr = InFile
         End If
         mvarFileName = LoadStr
+        ' Each file read starts afresh, so only its own blocks are kept.
+        HexRecs = Nothing
+        mvarIsLoaded = False
         TheFileStr = My.Computer.FileSystem.ReadAllText(mvarFileName)
         TheFileStr = Replace(TheFileStr, Chr(10), "")
         ' Only line feeds are removed; each piece after splitting on the colon still ends with the
@@ -93,8 +96,6 @@ Public Class HexFile
                         ' LastLen of -1 makes the next data record normally open a new block even
                         ' if its low address matches.
                         If LoadAddr <> (LastAddr + LastLen) Then
-                            ' HexRecs is not cleared at the start of a load, so a second call
-                            ' appends its blocks after the earlier ones.
                             If HexRecs Is Nothing Then
                                 Nr = 0
                                 ReDim HexRecs(Nr)
@@ -146,7 +147,7 @@ Public Class HexFile
                         Next
                     Case 1
                         ' Only an end-of-file record sets the loaded flag. Any records after it
-                        ' are ignored, and a file without one returns the earlier flag value.
+                        ' are ignored, and a file without one returns False.
                         mvarIsLoaded = True
                         Exit For
                     Case 2

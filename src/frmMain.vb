@@ -53,9 +53,9 @@ Public Class frmMain
             'Send the "download command" to the Micromite.
             'If it responds with the correct message it means that the MMBasic Executive is running in the Micromite
             Response = RPC.Send("?", "")
-            ' The match ignores case (CompareMethod.Text). If there is no match, the box stays
-            ' empty from the wipe above and the sequence still carries on.
-            If InStr(Response, "John Example", CompareMethod.Text) > 0 Then
+            ' The match ignores case (CompareMethod.Text). If there is no match, the box keeps
+            ' the download's progress dots and the sequence still carries on.
+            If InStr(Response, "Sam Example", CompareMethod.Text) > 0 Then
                 'If MMBasic Executive is running in the Micromite show an appropriate message
                 txtLoadMMBasicStatus.Text = Response
             End If
