@@ -128,7 +128,9 @@ Public Class RPC
                 ' A Windows Forms timer ticks only through the message loop, so this keeps it and
                 ' the form running during the wait.
                 Application.DoEvents()
-                tmp = tmp & .ReadExisting
+                ' Mono's ReadExisting waits for data and throws once ReadTimeout passes without any,
+                ' so it is called only when data is there.
+                If .BytesToRead > 0 Then tmp = tmp & .ReadExisting
                 ' A disabled timer is taken as the 5-second reply timeout.
                 If mvarRPCTimer.Enabled = False Then
                     tmp = "RPC Timeout" & vbCrLf
