@@ -1074,7 +1074,9 @@ Public Class MMProg32RPC
             ' "1234" and "0005", giving "&H12340005". Without the padding this would be "&H12345",
             ' which shifts the high half down.
             sResult = "&H" & sHighWord & sLowWord ' Reassemble the value
-            lResult = Val(sResult)
+            ' Val reads a value that fits in four hex digits, such as "&H0C000", as a 16-bit
+            ' Short, so the digits are converted as one 32-bit word.
+            lResult = Convert.ToInt32(Mid(sResult, 3), 16)
             XferData = lResult
             Return lResult
         End If
