@@ -77,25 +77,28 @@ Public Class HexFile
         TheFileStr = My.Computer.FileSystem.ReadAllText(mvarFileName)
         TheFileStr = Replace(TheFileStr, Chr(10), "")
         ' Only line feeds are removed; each piece after splitting on the colon still ends with the
-        ' checksum byte and any carriage return, which the fixed offsets below never reach.
+        ' checksum byte and any carriage return, which the fixed offsets below never reach. The
+        ' shortest record, the end-of-file record, is ten digits when no carriage return follows.
         FileLines = TheFileStr.Split(Chr(58))
         TheFileStr = ""
         Nr = 0
         doWrite = True
         ReDim tmp(4), tmp2(4)
         For i = FileLines.GetLowerBound(0) To FileLines.GetUpperBound(0)
-            If FileLines(i).Length > 10 Then
+            If FileLines(i).Length >= 10 Then
                 RecLen = Val("&H" & FileLines(i).Substring(0, 2))
                 RecType = Val("&H" & FileLines(i).Substring(6, 2))
                 LoadAddr = Val("&H" & (FileLines(i).Substring(2, 4))) And 65535
                 LoadStr = FileLines(i).Substring(8, RecLen * 2)
                 Select Case RecType
                     Case 0
+                        ' A part word at the end of a record is filled with erased bytes, &HFF.
+                        LoadStr = LoadStr.PadRight(((RecLen + 3) \ 4) * 8, "F"c)
                         FullAddr = HiExtAddr Or LoadAddr
-                        ' Only the low 16 bits are compared. After an extended address record,
-                        ' LastLen of -1 makes the next data record normally open a new block even
-                        ' if its low address matches.
-                        If LoadAddr <> (LastAddr + LastLen) Then
+                        ' Only the low 16 bits are compared. The first data record always opens a
+                        ' block. After an extended address record, LastLen of -1 makes the next
+                        ' data record normally open a new block even if its low address matches.
+                        If HexRecs Is Nothing OrElse LoadAddr <> (LastAddr + LastLen) Then
                             If HexRecs Is Nothing Then
                                 Nr = 0
                                 ReDim HexRecs(Nr)
@@ -112,11 +115,11 @@ Public Class HexFile
                         End If
                         With HexRecs(Nr)
                             If .Words Is Nothing Then
-                                ' Assumes each data record length is a multiple of 4; RecLen 16
-                                ' gives 4 words, read at hex offsets 0, 8, 16 and 24.
-                                ReDim .Words(RecLen \ 4 - 1)
+                                ' RecLen 16 gives 4 words, read at hex offsets 0, 8, 16 and 24; RecLen
+                                ' 6 gives 2, the second ending in two erased bytes.
+                                ReDim .Words((RecLen + 3) \ 4 - 1)
                             Else
-                                ReDim Preserve .Words(.WordCount - 1 + RecLen \ 4)
+                                ReDim Preserve .Words(.WordCount - 1 + (RecLen + 3) \ 4)
                             End If
                         End With
                         l = FullAddr

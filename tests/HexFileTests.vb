@@ -24,6 +24,14 @@ Public Class HexFileTests
     End Sub
 
     <Fact>
+    Public Sub LoadFile_TakesDataAtAddressZero_PartWords_AndLineFeedEndings()
+        Dim H As HexFile = Load((Rec(0, 0, "78563412AABB") & Rec(0, 1, "")).Replace(vbCr, ""))
+        Assert.True(H.IsLoaded)
+        Assert.Equal(0, Assert.Single(H.HexRecs).Address)
+        Assert.Equal({&H12345678, &HFFFFBBAA}, H.HexRecs(0).Words)
+    End Sub
+
+    <Fact>
     Public Sub TotalWords_LeavesOutErasedRows()
         Dim Text As String = Rec(0, 4, "1D00")
         For i As Integer = 0 To 63 Step 4                       ' 16 words a record: one erased row, one not
