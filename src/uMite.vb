@@ -10,7 +10,7 @@ Public Class uMite
     Private mvarFileName As String
     Private mvarIsLoaded As Boolean
     Private mvarlstShowOperations As ListBox
-    Private mvarVerbose As String
+    Private mvarVerbose As Boolean
     Private mvarSerialPort As SerialPort
     Private mvarDownloadStatus As TextBox
     ''' <summary>
@@ -113,9 +113,8 @@ Public Class uMite
                 Exit Do
             End If
         Loop While loops > 0
-        ' S stays empty only if the very first read timed out. If the last character read was not
-        ' '>', the check still passes.
-        If S = "" Then
+        ' Without the prompt the board is not ready, even when other characters came.
+        If S <> ">" Then
             MsgBox("Couldn't put uMite into download mode")
             Exit Function
         End If
@@ -132,8 +131,7 @@ Public Class uMite
         ' Reads and discards one reply line so the prompt search starts after it. With the 100 ms
         ' timeout this ReadLine is not caught if it times out.
         S = mvarSerialPort.ReadLine()
-        ' Runs exactly once, because loops is set to -1 at the end of every pass. So only one
-        ' character is read and tested against '>'.
+        ' Reads until the '>' prompt, a read timeout, or 500 other characters.
         Do
             Sleep(10)
             Try
@@ -144,9 +142,9 @@ Public Class uMite
             If S = ">" Then
                 Exit Do
             End If
-            loops = -1
+            loops -= 1
         Loop While loops > 0
-        If S = "" Then
+        If S <> ">" Then
             MsgBox("Couldn't put uMite into download mode")
             Exit Function
         End If
@@ -183,9 +181,9 @@ Public Class uMite
             If S = ">" Then
                 Exit Do
             End If
-            loops = -1
+            loops -= 1
         Loop While loops > 0
-        If S = "" Then
+        If S <> ">" Then
             MsgBox("Couldn't put uMite into download mode")
             Exit Function
         End If
@@ -257,9 +255,9 @@ Public Class uMite
             If S = ">" Then
                 Exit Do
             End If
-            loops = -1
+            loops -= 1
         Loop While loops > 0
-        If S = "" Then
+        If S <> ">" Then
             MsgBox("Couldn't Autosave downloaded code")
             Exit Function
         End If
@@ -309,7 +307,7 @@ Public Class uMite
     "Sub S6()", "SetPin 5, DOUT", "Pin(5)=0", "Pin(6)=0", "Pin(7)=0: Pause 100", "Pulse 7,.01", "Send8Bits(&H4d)", "Send8Bits(&H43)", "Send8Bits(&H48)", "Send8Bits(&H50)", "Pin(7)=1", "Pause 1", "End Sub", _
     "Sub S8()", "S7(&B11111,5)", "Pin(7)=0", "Pin(6)=0", "Pulse 6,.01", "Pin(7)=1", "End Sub", _
     "Sub Send8Bits(Byte)",  "Local I,M", "Pin(6)=0", "M=&H80", "For I=0 To 7", "Pin(5)=Byte And M", "Pulse 6,.01", "M=M\2", "Next I", "End Sub", _
-    "Sub S7(A,B)",  "If Numbits<1 Then B=6", "Local I,J,K", "J=&H1" _
+    "Sub S7(A,B)",  "If B<1 Then B=6", "Local I,J,K", "J=&H1" _
 ,"SetPin 5,DOUT","Pin(6)=0","For I=&H0 To B-1","Pin(5)=0:Pulse 6,.01", "Pin(5)=(A And J)", "Pulse 6,.01", "Pulse 6,.01", "Pulse 6,.01", "J=J*2", "Next I", "End Sub", _
         "Sub S4(A,B)", "Local I,M", _
 "SetPin 5,DOUT" _
