@@ -509,7 +509,7 @@ Public Class MMProg32RPC
         CtrlReg = GetPEResponse()
         ' Error report if the PE is not set correctly
         GET_DEVICEID = (CtrlReg >> 16) And &HFF ' move to required segment
-        If ((CtrlReg >> 16) And &HFF And GET_DEVICEID) <> GET_DEVICEID Then
+        If GET_DEVICEID <> &HA Then
             MsgBox("PE has not been downloaded correctly" & vbCrLf & "Restart Program to try again")
         End If
         ' Might be cleaner to add error than have a higher level routine act on the zero result.
@@ -569,7 +569,7 @@ Public Class MMProg32RPC
         ConfRead = (CtrlReg >> 16) And &HFF
 
         ' Error report if the PE is not set correctly
-        If (CtrlReg >> 16 And 255 And ConfRead) <> ConfRead Then
+        If ConfRead <> READ Then
             MsgBox(sProcedure & " did NOT execute correctly")
         End If
 
@@ -606,7 +606,7 @@ Public Class MMProg32RPC
         frmMain.lstHexFile.Items.Clear()
         frmMain.txtElapsed.Text = "0"
         ' The status timer runs at 2 s only while programming; it is stopped after the last
-        ' record.
+        ' record, or when the erase fails.
         mvartmrStatusUpdate.Interval = 2000
         mvartmrStatusUpdate.Enabled = True
         mvartmrStatusUpdate.Start()
@@ -621,6 +621,7 @@ Public Class MMProg32RPC
             MsgBox("Unable to erase Target Device !")
             frmMain.txtPEChipErase.Text = "Unable to erase Target Device !"
             ProgramChip = -1
+            mvartmrStatusUpdate.Enabled = False
             ' Returns -1 when the erase check fails. Otherwise the function value is never
             ' assigned, so it returns 0.
             Return ProgramChip
@@ -661,7 +662,8 @@ Public Class MMProg32RPC
                                PE.RowSize)
                             lStartAddress = lStartAddress + PE.RowSize * 4 ' 4 bytes per word
                             mvarWordsBurnt = mvarWordsBurnt + PE.RowSize
-                            If ((lResult >> 16) And &HFFFF) <> 0 Then
+                            ' The low half of the reply is the PE's status, 0 for a good row.
+                            If (lResult And &HFFFF) <> 0 Then
                                 MsgBox("Row_Program Failue ")
                             End If
                         Else
@@ -842,7 +844,7 @@ Public Class MMProg32RPC
             Next
         End With
         frmMain.lstHexFile.Items.Add("Read " & lTotalNoWords & "(&H" &
-                                    HexInt16(lLength) & ") Words read in")
+                                    HexInt16(lTotalNoWords) & ") Words read in")
 
         frmMain.lstHexFile.SelectedIndex = frmMain.lstHexFile.Items.Count - 1
 
@@ -909,7 +911,7 @@ Public Class MMProg32RPC
         ConfWordWrite = CtrlReg >> 16 And 255
 
         ' Error report if the PE is not set correctly
-        If (CtrlReg >> 16 And 255 And ConfWordWrite) <> ConfWordWrite Then
+        If ConfWordWrite <> WORD_PROGRAM Then
             MsgBox(sProcedure & " did NOT execute correctly")
         End If
         Return CtrlReg And &HFFFF
@@ -948,7 +950,7 @@ Public Class MMProg32RPC
         ConfProgram = CtrlReg >> 16 And 255
 
         ' Error report if the PE is not set correctly
-        If (CtrlReg >> 16 And 255 And ConfProgram) <> ConfProgram Then
+        If ConfProgram <> PROGRAM Then
             MsgBox(sProcedure & " did NOT execute correctly")
         End If
         Return CtrlReg And &HFFFF
@@ -987,7 +989,7 @@ Public Class MMProg32RPC
         ConfProgram = CtrlReg >> 16 And 255
 
         ' Error report if the PE is not set correctly
-        If (CtrlReg >> 16 And 255 And ConfProgram) <> ConfProgram Then
+        If ConfProgram <> ROW_PROGRAM Then
             MsgBox(sProcedure & " did NOT execute correctly")
         End If
         Return CtrlReg And &HFFFF

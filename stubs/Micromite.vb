@@ -299,13 +299,15 @@ Public Class Micromite
         Dim Header As Integer = Op << 16
         If Op = 7 Then Header = Header Or &H301                        ' EXEC_VERSION
         If Op = 10 Then Header = Header Or ((DeviceID >> 12) And &HFFFF) ' GET_DEVICEID
+        ' Programming outside the flash fails: the status, the low half, is not 0
+        If (Op = 0 OrElse Op = 3) AndAlso Not InFlash(Address) Then Header = Header Or 1
         Replies.Enqueue(Header)
         Select Case Op
             Case 0                                          ' ROW_PROGRAM
                 For i As Integer = 0 To RowSize - 1
                     ProgramWord(Address + 4 * i, Fast(2 + i))
                 Next
-                Log("Programmed a row of " & RowSize & " words at &H" & Hex(Address))
+                Log(If(InFlash(Address), "Programmed", "Refused") & " a row of " & RowSize & " words at &H" & Hex(Address))
             Case 1                                          ' READ
                 For i As Integer = 0 To (Fast(0) And &HFFFF) - 1
                     Replies.Enqueue(ReadWord(Address + 4 * i))
@@ -335,7 +337,13 @@ Public Class Micromite
 
     ' Flash bits can only be cleared by programming
     Private Sub ProgramWord(ByVal Address As Integer, ByVal Word As Integer)
-        Flash(Address And &H1FFFFFFF) = ReadWord(Address) And Word
+        If InFlash(Address) Then Flash(Address And &H1FFFFFFF) = ReadWord(Address) And Word
     End Sub
+
+    ' The 256 KB program flash and the 3 KB boot flash of the PIC32MX170F256B
+    Private Shared Function InFlash(ByVal Address As Integer) As Boolean
+        Dim A As Integer = Address And &H1FFFFFFF
+        Return (A >= &H1D000000 AndAlso A < &H1D040000) OrElse (A >= &H1FC00000 AndAlso A < &H1FC00C00)
+    End Function
 #End Region
 End Class
