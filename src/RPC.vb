@@ -149,7 +149,7 @@ Public Class RPC
 
         If Verbose Then
             With mvarlstResponses
-                .Items.Add("R:" & rdelay.Milliseconds.ToString & ":" & tmp)
+                .Items.Add("R:" & CLng(rdelay.TotalMilliseconds).ToString & ":" & tmp)
                 .SelectedIndex = .Items.Count - 1
             End With
         End If

@@ -430,7 +430,7 @@ Public Class frmMain
             StrtTime = Now
             Pass = MMProg32RPC.Checksum()
             S = Now.Subtract(StrtTime)
-            txtChecksumDevice.Text = S.Milliseconds
+            txtChecksumDevice.Text = If(Pass, "Checksum Verified OK ! ", "Checksum Verified BAD ! ") & CLng(S.TotalMilliseconds) & " ms"
         Else
             MsgBox("Load File to Program first")
         End If

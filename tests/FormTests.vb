@@ -88,6 +88,30 @@ Public Class FormTests
                    UI.Handle(F, "btnVerify_Click")
                    Assert.Equal(Recs(2).Words, Recs(2).WordsIn)
                    Assert.Equal("Chip successfully verified", F.txtVerifyStatus.Text)
+                   UI.Handle(F, "btnChecksum_Click")
+                   Assert.StartsWith("Checksum Verified OK !", F.txtChecksumDevice.Text)
+                   F.Close()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Program_RowOutsideTheFlash_IsReported()
+        UI.Run(Sub()
+                   Dim F As frmMain = UI.Start(UI.Data("beyond.hex"), Nothing)
+                   UI.Connect(F)
+                   F.btnProgram.PerformClick()
+                   Assert.Equal({"Row_Program Failue ", "Checksum Verified BAD !"}, UI.Messages)
+                   F.Close()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Download_WithVerboseNeverSet_UploadsTheExecutive()
+        UI.Run(Sub()
+                   Dim F As frmMain = UI.Start(UI.Sample, Nothing)
+                   UI.Connect(F)
+                   Dim Upload As New uMite With {.SerialPort = F.SerialPort1, .DownloadStatus = F.txtLoadMMBasicStatus}
+                   Assert.True(Upload.Download())
                    F.Close()
                End Sub)
     End Sub
