@@ -1,27 +1,23 @@
 Public Class MMProg32RPC
-    ''' <summary>
-    ''' These are kept as hex strings. Callers convert them with Val or CInt, both of which accept
-    ''' the &amp;H prefix.
-    ''' </summary>
-    Private Const MTAP_COMMAND As String = "&H7"
-    Private Const MTAP_SW_MTAP As String = "&H4"
-    Private Const MTAP_SW_ETAP As String = "&H5"
-    Private Const MTAP_IDCODE As String = "&H1" '/* JTAG Device Identification Register (R) */
+    Private Const MTAP_COMMAND As Integer = &H7
+    Private Const MTAP_SW_MTAP As Integer = &H4
+    Private Const MTAP_SW_ETAP As Integer = &H5
+    Private Const MTAP_IDCODE As Integer = &H1 '/* JTAG Device Identification Register (R) */
 
-    Private Const MCHP_STATUS As String = "&H0"       '/* nvm Status Register (R) */
-    Private Const MCHP_ASSERT_RST As String = "&HD1" '/* Assert device reset */
-    Private Const MCHP_DE_ASSERT_RST As String = "&HD0" '/* De-assert device reset */
-    Private Const MCHP_ERASE As String = "&HFC"       '/* Erase Flash Device (W) */
-    Private Const MCHP_FLASH_ENABLE As String = "&HFE" '/* Enable Flash Controller */
-    Private Const MCHP_FLASH_DISABLE As String = "&HFD" '/* Disable Flash Controller */
+    Private Const MCHP_STATUS As Integer = &H0       '/* nvm Status Register (R) */
+    Private Const MCHP_ASSERT_RST As Integer = &HD1 '/* Assert device reset */
+    Private Const MCHP_DE_ASSERT_RST As Integer = &HD0 '/* De-assert device reset */
+    Private Const MCHP_ERASE As Integer = &HFC       '/* Erase Flash Device (W) */
+    Private Const MCHP_FLASH_ENABLE As Integer = &HFE '/* Enable Flash Controller */
+    Private Const MCHP_FLASH_DISABLE As Integer = &HFD '/* Disable Flash Controller */
 
-    Private Const ETAP_ADDRESS As String = "&H08" '/* Memory Address Register (W) */
-    Private Const ETAP_DATA As String = "&H09" '/* Memory Data Register (R/W) */
-    Private Const ETAP_CONTROL As String = "&H0A" '/* Control Register (R/W) */
-    Private Const ETAP_EJTAGBOOT As String = "&H0C" '/* Force DMA Boot Vector (R/W) */
+    Private Const ETAP_ADDRESS As Integer = &H08 '/* Memory Address Register (W) */
+    Private Const ETAP_DATA As Integer = &H09 '/* Memory Data Register (R/W) */
+    Private Const ETAP_CONTROL As Integer = &H0A '/* Control Register (R/W) */
+    Private Const ETAP_EJTAGBOOT As Integer = &H0C '/* Force DMA Boot Vector (R/W) */
 
     Const ETAP_FASTDATA As Integer = 14 '/* Data Register for Fastdata access (R/W) */
-    Const CPS As Integer = &H80& '/* Code Protect */
+    Const CPS As Integer = &H80 '/* Code Protect */
     Const NVMERR As Integer = &H20             '/* Flash Controller Error Bit */
     Const CFGRDY As Integer = &H8   '/* Device Configuration Register Read bitmask */
     Const FCBUSY As Integer = &H4                    '/* Flash Controller Busy Bit */
@@ -108,15 +104,11 @@ Public Class MMProg32RPC
         End Set
     End Property
     Private mvarTimeout As Boolean
-    ''' <summary>
-    ''' Backed by a Boolean. The getter gives "True" or "False", and setting a string that is not a
-    ''' Boolean throws InvalidCastException.
-    ''' </summary>
-    Public Property Timeout() As String
+    Public Property Timeout() As Boolean
         Get
             Timeout = mvarTimeout
         End Get
-        Set(ByVal Value As String)
+        Set(ByVal Value As Boolean)
             mvarTimeout = Value
         End Set
     End Property
@@ -140,9 +132,9 @@ Public Class MMProg32RPC
     End Property
 
     Private mvartmrStatusUpdate As Timer
-    Public Property tmrStatusUpdata() As Timer
+    Public Property tmrStatusUpdate() As Timer
         Get
-            tmrStatusUpdata = mvartmrStatusUpdate
+            tmrStatusUpdate = mvartmrStatusUpdate
         End Get
         Set(ByVal Value As Timer)
             mvartmrStatusUpdate = Value
@@ -197,22 +189,21 @@ Public Class MMProg32RPC
     Function CheckStatus() As Long
         '' Check MCHP status
         Dim result As Long
-        Dim i As Long
 
-        i = SetMode(31, 6)
-        SendCommand(Val(MTAP_SW_MTAP), 5)
-        SendCommand(Val(MTAP_COMMAND), 5)
+        SetMode(31, 6)
+        SendCommand(MTAP_SW_MTAP, 5)
+        SendCommand(MTAP_COMMAND, 5)
         '' Send SStatusCheck Command with a timeout
         mvartmrStatusCheck.Interval = 500
         mvartmrStatusCheck.Enabled = True
         Do
-            result = XferData(Val(MCHP_STATUS), 8)
+            result = XferData(MCHP_STATUS, 8)
             If mvartmrStatusCheck.Enabled = False Then
                 mvarTimeout = True
                 Exit Do
             End If
             ' Loop until the Status register is = 8 in this manner
-        Loop Until (result And 12) = 8
+        Loop Until (result And (CFGRDY + FCBUSY)) = CFGRDY
         mvartmrStatusCheck.Enabled = False
         result = ReadMCHPStatus()
         CheckStatus = result
@@ -224,69 +215,66 @@ Public Class MMProg32RPC
 #Region "Commands to change PE sequence"
     Public Function CheckDeviceId() As Long
 
-        SendCommand(Val(MTAP_IDCODE), 5)
-        ' NVMERR (32) is used as the bit count, so the ID is read as a full 32-bit transfer.
-        CheckDeviceId = XferData(0, NVMERR)
+        SendCommand(MTAP_IDCODE, 5)
+        CheckDeviceId = XferData(0, 32)
 
     End Function
 
 
     Public Function EraseChip() As Long
         Dim result As Long
-        Dim i As Long
 
         '' Select the MCHP TAP
-        SendCommand(Val(MTAP_SW_MTAP), 5)
+        SendCommand(MTAP_SW_MTAP, 5)
         '' Set MCHP in Command Mode
-        SendCommand(Val(MTAP_COMMAND), 5)
-        result = XferData(Val(MCHP_ERASE), 8)
+        SendCommand(MTAP_COMMAND, 5)
+        result = XferData(MCHP_ERASE, 8)
         Threading.Thread.Sleep(10)
         ' Send SStatusCheck Command with a timeout
         mvartmrStatusCheck.Interval = 500
         mvartmrStatusCheck.Enabled = True
         mvarTimeout = False
         Do
-            result = XferData(Val(MCHP_STATUS), 8)
+            result = XferData(MCHP_STATUS, 8)
 
             If mvartmrStatusCheck.Enabled = False Then
                 mvarTimeout = True
                 Exit Do
 
             End If
-        Loop Until (result And (CFGRDY + FCBUSY)) = 8
+        Loop Until (result And (CFGRDY + FCBUSY)) = CFGRDY
         mvartmrStatusCheck.Enabled = False
 
         End Function
 
     Public Function SerialExecutionMode() As Long
-        Dim CORE_RESET As Integer
         Dim result As Long
 
         '' Select the MCHP TAP
-        SendCommand(Val(MTAP_SW_MTAP), 5)
+        SendCommand(MTAP_SW_MTAP, 5)
         '' Set MCHP in Command Mode
-        SendCommand(Val(MTAP_COMMAND), 5)
+        SendCommand(MTAP_COMMAND, 5)
         Threading.Thread.Sleep(10)
-        result = XferData(Val(MCHP_STATUS), 8)
-        ' &H80 is the CPS bit, and zero means protection is on. The function returns 0 before
-        ' reset is ever asserted.
-        If (result And &H80) = 0 Then 'Test for code protection ON
+        result = XferData(MCHP_STATUS, 8)
+        ' A clear CPS bit means protection is on. The function returns 0 before reset is ever
+        ' asserted.
+        If (result And CPS) = 0 Then 'Test for code protection ON
             MsgBox("Code Protection is in force, you MUST Erase the chip first")
             Return 0
         End If
         ' The EJTAGBOOT instruction is sent while reset is held and before it is released. Keep
         ' this order: assert, ETAP EJTAGBOOT, back to MTAP, then de-assert.
-        result = XferData(Val(MCHP_ASSERT_RST), 8)  ' Assert reset
-        SendCommand(Val(MTAP_SW_ETAP), 5)
-        SendCommand(Val(ETAP_EJTAGBOOT), 5)
-        SendCommand(Val(MTAP_SW_MTAP), 5)
-        SendCommand(Val(MTAP_COMMAND), 5)
-        result = XferData(Val(MCHP_DE_ASSERT_RST), 8)  ' De-assert the reset line
-        result = XferData(Val(MCHP_FLASH_ENABLE), 8)  ' Enable Flash Controller
+        result = XferData(MCHP_ASSERT_RST, 8)  ' Assert reset
+        SendCommand(MTAP_SW_ETAP, 5)
+        SendCommand(ETAP_EJTAGBOOT, 5)
+        SendCommand(MTAP_SW_MTAP, 5)
+        SendCommand(MTAP_COMMAND, 5)
+        result = XferData(MCHP_DE_ASSERT_RST, 8)  ' De-assert the reset line
+        result = XferData(MCHP_FLASH_ENABLE, 8)  ' Enable Flash Controller
         Sleep(10)
-        result = XferData(Val(MCHP_STATUS), 8)
+        result = XferData(MCHP_STATUS, 8)
         ' The function leaves ETAP selected, ready for the RAM loader and Fastdata transfers.
-        SendCommand(Val(MTAP_SW_ETAP), 5)
+        SendCommand(MTAP_SW_ETAP, 5)
         Return result
     End Function
 
@@ -305,8 +293,8 @@ Public Class MMProg32RPC
         If PE.IsLoaded = True Then
             ' Show the progress of the download
             frmMain.txtPE_EXEC_VERSION.Text = frmMain.txtPE_EXEC_VERSION.Text & "1"
-            SendCommand(Val(MTAP_SW_ETAP), 5) 'Select TAPs
-            lResult = XferData(0, NVMERR)
+            SendCommand(MTAP_SW_ETAP, 5) 'Select TAPs
+            lResult = XferData(0, 32)
 
             lResult = XferInstruction(&H3C04BF88)
             lResult = XferInstruction(&H34842000)
@@ -376,7 +364,7 @@ Public Class MMProg32RPC
             frmMain.txtPE_EXEC_VERSION.Text = frmMain.txtPE_EXEC_VERSION.Text & "7"
 
             ' Send the PE itself through the Fastdata register
-            SendCommand(Val(MTAP_SW_ETAP), 5)
+            SendCommand(MTAP_SW_ETAP, 5)
             SendCommand(ETAP_FASTDATA, 5)
             ' The Fastdata stream is the address, then the size, then exactly PE_SIZE opcodes.
             lResult = XferFastData(PE.PE_ADDRESS)
@@ -398,13 +386,13 @@ Public Class MMProg32RPC
             MsgBox("No Device Selected")
         End If
         ' When no PE is loaded, lResult keeps its default 0, so 0 is returned.
-        Return Val(lResult)
+        Return lResult
     End Function
 
     Public Function ReadMCHPStatus() As Long
-        SendCommand(CInt(MTAP_SW_MTAP), 5)
-        SendCommand(CInt(MTAP_COMMAND), 5)
-        ReadMCHPStatus = XferData(CInt(MCHP_STATUS), 8)
+        SendCommand(MTAP_SW_MTAP, 5)
+        SendCommand(MTAP_COMMAND, 5)
+        ReadMCHPStatus = XferData(MCHP_STATUS, 8)
     End Function
 
 #Region "ETAP commands to chip"
@@ -417,9 +405,8 @@ Public Class MMProg32RPC
     ''' </summary>
     Public Function GetPEResponse() As Integer
 
-        Dim lStatus As Integer
         Dim lResult As Integer
-        SendCommand(Val(ETAP_CONTROL), 5)
+        SendCommand(ETAP_CONTROL, 5)
         ' The wait is up to 5000 ms, compared with 500 ms for the MCHP status polls.
         mvartmrStatusCheck.Interval = 5000
         mvartmrStatusCheck.Enabled = True
@@ -437,21 +424,21 @@ Public Class MMProg32RPC
 
             ' The control register is written with &H4C000 on each pass. The loop exits only once
             ' bit &H40000 is set in the reply or the timer has been turned off.
-            lResult = XferData(&H4C000, NVMERR)
+            lResult = XferData(&H4C000, 32)
             ' Only loop if the serial exec bit is not set
         Loop While (lResult And &H40000) = 0
         mvartmrStatusCheck.Enabled = False
         '' We should have left the loop because of the serial exec bit not because of a TIMEOUT
         If mvarTimeout = False Then
-            SendCommand(Val(ETAP_DATA), 5)
+            SendCommand(ETAP_DATA, 5)
             ' Xfer 32 bits to the chip
-            lResult = XferData(&H0, NVMERR)
+            lResult = XferData(&H0, 32)
 
             'now we need to put the chip back into the same state
-            SendCommand(Val(ETAP_CONTROL), 5)
+            SendCommand(ETAP_CONTROL, 5)
             ' &HC000 is &H4C000 without bit &H40000. It is written back after the data word has
             ' been read.
-            lStatus = XferData(&HC000, NVMERR)
+            XferData(&HC000, 32)
             GetPEResponse = lResult
         Else
             MsgBox("GetPEResponse Timeout")
@@ -464,17 +451,13 @@ Public Class MMProg32RPC
 
 
     Public Function PE_Exec_Version() As Integer
-        Static sProcedure As String
-        sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
 
         'This should only be called once the PE is loaded already
-
-        Dim EXEC_VERSION As Integer = 7
 
         Dim CtrlReg As Integer
         Dim lResult As Integer
 
-        SendCommand(Val(MTAP_SW_ETAP), 5)
+        SendCommand(MTAP_SW_ETAP, 5)
 
         SendCommand(ETAP_FASTDATA, 5)
         ' A command word carries its opcode in the upper 16 bits, so 7 << 16 is &H70000.
@@ -495,21 +478,19 @@ Public Class MMProg32RPC
 
 
     Public Function PE_GET_DEVICEID() As Long
-        Static sProcedure As String
-        sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
 
         Dim CtrlReg As Integer
         Dim lResult As Integer
-        Dim GET_DEVICEID As Integer
-        GET_DEVICEID = &HA
+        Dim ConfDeviceID As Integer
+        ConfDeviceID = GET_DEVICEID
 
         ' Lower byte returned is device version.
         SendCommand(ETAP_FASTDATA, 5)
-        lResult = XferFastData(GET_DEVICEID << 16)
+        lResult = XferFastData(ConfDeviceID << 16)
         CtrlReg = GetPEResponse()
         ' Error report if the PE is not set correctly
-        GET_DEVICEID = (CtrlReg >> 16) And &HFF ' move to required segment
-        If GET_DEVICEID <> &HA Then
+        ConfDeviceID = (CtrlReg >> 16) And &HFF ' move to required segment
+        If ConfDeviceID <> GET_DEVICEID Then
             MsgBox("PE has not been downloaded correctly" & vbCrLf & "Restart Program to try again")
         End If
         ' Might be cleaner to add error than have a higher level routine act on the zero result.
@@ -519,16 +500,12 @@ Public Class MMProg32RPC
     End Function
 
     Public Function PE_CHIP_ERASE()
-        Static sProcedure As String
-        sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
-        Dim CHIP_ERASE_MASK As Integer
-        CHIP_ERASE_MASK = &H4
         Dim CtrlReg As Integer
         Dim lResult As Integer
 
-        SendCommand(Val(MTAP_SW_ETAP), 5)
+        SendCommand(MTAP_SW_ETAP, 5)
         SendCommand(ETAP_FASTDATA, 5)
-        lResult = XferFastData(CHIP_ERASE_MASK << 16)
+        lResult = XferFastData(CHIP_ERASE << 16)
 
         ' Xfer the address
         lResult = XferFastData(&H1D000000)
@@ -536,7 +513,7 @@ Public Class MMProg32RPC
         CtrlReg = GetPEResponse()
 
         ' Error report if the PE is not set correctly
-        If (CtrlReg >> 16 And 255 And CHIP_ERASE_MASK) <> CHIP_ERASE_MASK Then
+        If (CtrlReg >> 16 And 255 And CHIP_ERASE) <> CHIP_ERASE Then
             MsgBox("PE has not been downloaded correctly" & vbCrLf & _
          "Restart Program to try again")
         End If
@@ -555,7 +532,7 @@ Public Class MMProg32RPC
         Dim ConfRead As Integer
         Dim CtrlReg As Integer
 
-        ConfRead = 1
+        ConfRead = READ
 
         SendCommand(ETAP_FASTDATA, 5)
 
@@ -583,7 +560,6 @@ Public Class MMProg32RPC
 
 #Region "Program Functions"
     Function ProgramChip() As Integer
-        Dim lThisChar As Long
         Dim lStartAddress As Integer
         Dim lWordsThisLine As Integer
         Dim lAddressesThisLine As Integer
@@ -591,18 +567,13 @@ Public Class MMProg32RPC
         Dim lLoop1 As Integer
         Dim lLoop2 As Integer
         Dim lResult As Integer
-        Dim ldentical As Boolean
+        Dim lIdentical As Boolean
 
         Const lNumberOfWordsInHexFile As Integer = 32
-        Dim i As Integer
         ' lData has indices 0 to 32, so PE.RowSize must not exceed 33.
         Dim lData(lNumberOfWordsInHexFile) As Integer
         Dim lSLRvalue As Integer
 
-        ' capture Start time
-        Dim Starttime As Date
-        Dim TotalTime As Date
-        Starttime = TimeOfDay
         frmMain.lstHexFile.Items.Clear()
         frmMain.txtElapsed.Text = "0"
         ' The status timer runs at 2 s only while programming; it is stopped after the last
@@ -645,16 +616,16 @@ Public Class MMProg32RPC
                 If lAddressesThisLine > 0 Then
                     For lLoop2 = 0 To ((lAddressesThisLine * 32) - 1) _
                       Step PE.RowSize
-                        ldentical = True
+                        lIdentical = True
                         For lLoop1 = 0 To PE.RowSize - 1
                             lData(lLoop1) = .HexRecs(lLoop).Words(lLoop2 + lLoop1)
                             ' -1 is &HFFFFFFFF. A row made only of that value is not sent, but the
                             ' address still moves on by a full row.
                             If lData(lLoop1) <> -1 Then
-                                ldentical = False ' look for non blank file
+                                lIdentical = False ' look for non blank file
                             End If
                         Next
-                        If ldentical = False Then ' program if not blank
+                        If lIdentical = False Then ' program if not blank
                             frmMain.lstHexFile.Items.Add _
                               ("Programming " & PE.RowSize.ToString & " Words at &H" & HexWord(lStartAddress))
                             frmMain.lstHexFile.SelectedIndex = frmMain.lstHexFile.Items.Count - 1
@@ -668,7 +639,7 @@ Public Class MMProg32RPC
                             End If
                         Else
                             ' Blank row -- next address
-                            ldentical = True
+                            lIdentical = True
                             lStartAddress = lStartAddress + PE.RowSize * 4 ' bytes per address
                         End If
                     Next
@@ -701,8 +672,6 @@ Public Class MMProg32RPC
 #Region "Read CRC Checksum of Program Code"
 
     Public Function PE_CHECKSUM(ByVal Address As Integer, ByVal Length As Integer) As Integer
-        Static sProcedure As String
-        sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
         Dim CtrlReg As Integer
         Dim lResult As Integer
 
@@ -733,8 +702,6 @@ Public Class MMProg32RPC
     End Function
 
     Public Function Checksum() As Boolean
-        Static sProcedure As String
-        sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
 
         ' This function goes through the AddressBlock file and calls a PE function to check the Checksum
         ' Then assess whether there is a difference between the expected Checksum and the Flash Checksum
@@ -786,11 +753,11 @@ Public Class MMProg32RPC
             For i = .HexRecs.GetLowerBound(0) To .HexRecs.GetUpperBound(0)
                 lAddress = .HexRecs(i).Address
                 lLength = .HexRecs(i).WordCount
-                frmMain.txtReadStatus.Text = HexWord((lAddress.ToString))
+                frmMain.txtReadStatus.Text = HexWord(lAddress)
 
                 frmMain.lstHexFile.Items.Add("Read " & lLength & "(&H" & HexInt16(lLength) & ") Words starting at &H" & HexWord(lAddress))
                 frmMain.lstHexFile.SelectedIndex = frmMain.lstHexFile.Items.Count - 1
-                ReDim .HexRecs(i).WordsIn((lLength - 1))
+                ReDim .HexRecs(i).WordsIn(lLength - 1)
                 Dim k As Integer  '  to rebuild the .WordsIn array
                 k = 0
                 ' For example, 10000 words give y = 2 blocks (8192 words) and z = 1808. Exactly
@@ -894,7 +861,7 @@ Public Class MMProg32RPC
         sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
 
         Dim ConfWordWrite As Integer
-        ConfWordWrite = 3
+        ConfWordWrite = WORD_PROGRAM
 
         Dim CtrlReg As Integer
         Dim lResult As Integer
@@ -924,8 +891,6 @@ Public Class MMProg32RPC
         sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
 
         Dim ConfProgram As Integer
-        Dim ConfProgramWordCount As Integer
-        ConfProgramWordCount = Count
         Dim CtrlReg As Integer
         Dim lResult As Integer
 
@@ -965,8 +930,6 @@ Public Class MMProg32RPC
         sProcedure = System.Reflection.MethodBase.GetCurrentMethod().Name
 
         Dim ConfProgram As Integer
-        Dim ConfProgramWordCount As Integer
-        ConfProgramWordCount = Count
         Dim CtrlReg As Integer
         Dim lResult As Integer
 
@@ -1043,15 +1006,12 @@ Public Class MMProg32RPC
     Public Function XferData(ByVal Command As Integer, ByVal NumBits As Integer) _
                   As Long
 
-        Dim sValue As String        ' Result as a string for translation and return
         Dim sResult As String       ' Result as a string for assembly of data
 
         Dim sHighWord As String
         Dim sLowWord As String
 
-        ' Callers that pass NVMERR (&H20 = 32) as the bit count take the 32-bit branch below.
-        ' Changing NVMERR would change the transfer width of those calls. Any count of 17 or more
-        ' always sends a full 32 bits as two 16-bit halves.
+        ' Any count of 17 or more always sends a full 32 bits as two 16-bit halves.
         If NumBits < 17 Then  'as 16 bits plus sign bit
             sResult = RPC.Send("XferData", Command.ToString & "," _
                               & NumBits.ToString)
@@ -1065,10 +1025,10 @@ Public Class MMProg32RPC
                               & sLowWord)
             ' Split the result into High and Low words
             sHighWord = Mid(sResult, 1, InStr(sResult, ",") - 1)
-            sHighWord = Hex((Val(sHighWord)))
+            sHighWord = Hex(Val(sHighWord))
             ' We need to sort out the response with the highest bit first.
             sLowWord = Mid(sResult, InStr(sResult, ",") + 1)
-            sLowWord = Hex((Val(sLowWord)))
+            sLowWord = Hex(Val(sLowWord))
             ' Pad out the return value
             sLowWord = New String("0", 4 - sLowWord.Length) & sLowWord
             ' Each half comes back as a decimal string; both are turned into hex and the low half
@@ -1079,7 +1039,6 @@ Public Class MMProg32RPC
             ' Val reads a value that fits in four hex digits, such as "&H0C000", as a 16-bit
             ' Short, so the digits are converted as one 32-bit word.
             lResult = Convert.ToInt32(Mid(sResult, 3), 16)
-            XferData = lResult
             Return lResult
         End If
     End Function

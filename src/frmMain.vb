@@ -210,7 +210,7 @@ Public Class frmMain
         With MMProg32RPC
             .RPC = RPC                                  'RPC is the low level communication interface
             .tmrStatusCheck = tmrStatusCheck            'Needed for timeout alerts to end the timer
-            .tmrStatusUpdata = tmrStatusUpdate          'Timer used to update the program percentage field and time elapsed field
+            .tmrStatusUpdate = tmrStatusUpdate          'Timer used to update the program percentage field and time elapsed field
             .PE = PE                                    'Defines the target device characteristics and the PE to be used
             .BurnFile = BurnFile                        'This is the .hex file to be programmed into the target
             .Verbose = False                            'Switches verbose mode in the class OFF or ON
