@@ -61,7 +61,7 @@ Public Class HexFile
     Public Function LoadFile(ByVal InFile As String) As Boolean
         Dim HiExtAddr As Integer, RecLen As Short, FullAddr As Integer, LastAddr As Integer, LastLen As Short, RecType As Short
         Dim LoadStr As String, TheFileStr As String, FileLines() As String
-        Dim RecStr As String, WordsRead() As String, tmp() As String, tmp2() As Integer, i As Integer, j As Integer, Nr As Integer
+        Dim RecStr As String, tmp() As String, tmp2() As Integer, i As Integer, j As Integer, Nr As Integer
         Dim k As Integer, l As Integer, doWrite As Boolean, LoadAddr As Integer
         If InFile = "" Then
             LoadStr = GetFileName("Hex Files(*.hex)|*.hex|")
@@ -75,11 +75,11 @@ Public Class HexFile
         HexRecs = Nothing
         mvarIsLoaded = False
         TheFileStr = My.Computer.FileSystem.ReadAllText(mvarFileName)
-        TheFileStr = Replace(TheFileStr, Chr(10), "")
+        TheFileStr = Replace(TheFileStr, vbLf, "")
         ' Only line feeds are removed; each piece after splitting on the colon still ends with the
         ' checksum byte and any carriage return, which the fixed offsets below never reach. The
         ' shortest record, the end-of-file record, is ten digits when no carriage return follows.
-        FileLines = TheFileStr.Split(Chr(58))
+        FileLines = TheFileStr.Split(":"c)
         TheFileStr = ""
         Nr = 0
         doWrite = True
@@ -88,7 +88,7 @@ Public Class HexFile
             If FileLines(i).Length >= 10 Then
                 RecLen = Val("&H" & FileLines(i).Substring(0, 2))
                 RecType = Val("&H" & FileLines(i).Substring(6, 2))
-                LoadAddr = Val("&H" & (FileLines(i).Substring(2, 4))) And 65535
+                LoadAddr = Val("&H" & FileLines(i).Substring(2, 4)) And 65535
                 LoadStr = FileLines(i).Substring(8, RecLen * 2)
                 Select Case RecType
                     Case 0
@@ -109,7 +109,6 @@ Public Class HexFile
                             With HexRecs(Nr)
                                 .WordCount = 0
                                 .Address = FullAddr
-                                l = FullAddr
                                 .ChecksumWords = 0
                             End With
                         End If
@@ -122,20 +121,18 @@ Public Class HexFile
                                 ReDim Preserve .Words(.WordCount - 1 + (RecLen + 3) \ 4)
                             End If
                         End With
-                        l = FullAddr
                         LastAddr = LoadAddr
                         LastLen = RecLen
 
                         For j = 0 To (RecLen * 2) - 1 Step 8   ' Get the next word
                             RecStr = LoadStr.Substring(j, 8)
-                            tmp(3) = RecStr.Substring(6, 2) : tmp2(3) = Val("&H" & LPad(Hex(Val("&H" & tmp(3))), 2, "0"))
-                            tmp(2) = RecStr.Substring(4, 2) : tmp2(2) = Val("&H" & LPad(Hex(Val("&H" & tmp(2))), 2, "0"))
-                            tmp(1) = RecStr.Substring(2, 2) : tmp2(1) = Val("&H" & LPad(Hex(Val("&H" & tmp(1))), 2, "0"))
-                            tmp(0) = RecStr.Substring(0, 2) : tmp2(0) = Val("&H" & LPad(Hex(Val("&H" & tmp(0))), 2, "0"))
+                            tmp(3) = RecStr.Substring(6, 2) : tmp2(3) = Val("&H" & tmp(3))
+                            tmp(2) = RecStr.Substring(4, 2) : tmp2(2) = Val("&H" & tmp(2))
+                            tmp(1) = RecStr.Substring(2, 2) : tmp2(1) = Val("&H" & tmp(1))
+                            tmp(0) = RecStr.Substring(0, 2) : tmp2(0) = Val("&H" & tmp(0))
                             ' Bytes are stored little-endian, so data "78563412" becomes the word
                             ' &H12345678.
                             tmp2(4) = tmp2(3) << 24 Or tmp2(2) << 16 Or tmp2(1) << 8 Or tmp2(0)
-                            tmp(4) = "&H" & tmp(3) & tmp(2) & tmp(1) & tmp(0)
                             With HexRecs(Nr)
                                 .Words(.WordCount) = tmp2(4)
                                 ' Sums the four bytes of each word; &H12345678 adds
@@ -161,7 +158,6 @@ Public Class HexFile
                         ' The two data bytes become the upper half of later addresses; "0001"
                         ' gives &H10000, so load address &H0100 maps to &H10100.
                         HiExtAddr = Val("&H" & LoadStr) << 16
-                        l = -1
                         LastLen = -1
                     Case 5
                         MsgBox("5")
@@ -182,7 +178,6 @@ Public Class HexFile
                 ' With 70 words there are 2 full rows and 6 remaining words; the remaining words
                 ' are always counted, so if one full row is erased the total is 38.
                 j = HexRecs(i).WordCount \ 32            ' Get number of full rows
-                Nr = 0
                 If j > 0 Then
                     For l = 0 To (j * 32) - 1 Step 32
                         doWrite = True
@@ -220,6 +215,4 @@ Public Class HexFile
         End With
         GetFileName = FN
     End Function
-    Public Sub New()
-    End Sub
 End Class
