@@ -1,8 +1,5 @@
 Option Explicit On
-Imports System
 Imports System.IO.Ports
-Imports System.Threading
-Imports System.Windows.Forms
 Public Class RPC
     Private mvarSerialPort As SerialPort
     Private mvarRPCTimer As Windows.Forms.Timer
@@ -62,7 +59,6 @@ Public Class RPC
     Public Function Send(ByVal cmd As String, ByVal Args As String) As String
         Dim tmp As String
         Dim retcmd As String
-        Dim retargs As String
         Dim sdelay As DateTime
         Dim rdelay As TimeSpan
 

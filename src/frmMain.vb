@@ -7,7 +7,6 @@ Public Class frmMain
     Dim BurnFile As HexFile
     Dim uMite As uMite
     Dim ComPort As String
-    Dim BurnFilename As String
 
 
     Private Sub btnConnect_Click(sender As System.Object, e As System.EventArgs) Handles btnConnect.Click
@@ -27,7 +26,6 @@ Public Class frmMain
                     Catch
                         MsgBox(.PortName & " is already in use. Terminate the application using " & .PortName & " and try connecting again")
                         Exit Sub
-                    Finally
                     End Try
                 End With
             End If
@@ -107,18 +105,16 @@ Public Class frmMain
 
     Private Sub frmMain_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         'Check if a valid Port is selected
-        Dim ComPortNo As Integer
         Dim regkey As RegistryKey
         ' Load opens these keys as "Software\..."; registry key names are not case sensitive, so
         ' both refer to the same key.
-        Dim RegPath = "SOFTWARE\\BRIBELIX\\" & Application.ProductName & "\\ComPort"
+        Dim RegPath = "SOFTWARE\BRIBELIX\" & Application.ProductName & "\ComPort"
 
         If Not ComPort = "" Then
             regkey = Registry.CurrentUser.OpenSubKey(RegPath, True)
             If regkey Is Nothing Then
                 regkey = Registry.CurrentUser.CreateSubKey(RegPath)
             End If
-            ComPortNo = 1
             If Not regkey Is Nothing Then ' Could not create the key? Then return
                 ' Mid from position 4 skips "COM", e.g. "COM12" becomes "12", and Val turns that
                 ' into 12.
@@ -130,7 +126,7 @@ Public Class frmMain
         ' The value stored is BurnFile.FileName, not the text box contents. The save is skipped
         ' when the box is empty.
         If Not txtBurnFile.Text = "" Then
-            RegPath = "SOFTWARE\\BRIBELIX\\" & Application.ProductName & "\\BurnFile"
+            RegPath = "SOFTWARE\BRIBELIX\" & Application.ProductName & "\BurnFile"
             regkey = Registry.CurrentUser.OpenSubKey(RegPath, True)
             If regkey Is Nothing Then
                 regkey = Registry.CurrentUser.CreateSubKey(RegPath)
@@ -146,7 +142,6 @@ Public Class frmMain
     Private Sub frmMain_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         'Make up the available combo box list of available COM ports
         Dim portNames As String()
-        Dim portName As String
         Dim I As Integer
         Dim ComPortNo As Integer
         Dim RegPath As String
@@ -162,7 +157,7 @@ Public Class frmMain
             For I = portNames.GetLowerBound(0) To portNames.GetUpperBound(0)
 
                 ' Substring(3) drops the "COM" prefix and Val makes it a number, e.g. "COM12"
-                ' becomes 12. The items are numbers, which the test at 171 relies on.
+                ' becomes 12. The items are numbers, which the preset loop below relies on.
                 cboComPort.Items.Add(Val(portNames(I).Substring(3)))
 
             Next
@@ -171,13 +166,13 @@ Public Class frmMain
         ComPort = ""
         'Get the value from the registry
 
-        RegPath = "Software\\BRIBELIX\\" & Application.ProductName & "\\ComPort"
+        RegPath = "Software\BRIBELIX\" & Application.ProductName & "\ComPort"
         regkey = Registry.CurrentUser.OpenSubKey(RegPath, False)
         ComPortNo = 1
         If Not regkey Is Nothing Then ' Was there an error opening the key?
             ComPortNo = regkey.GetValue("PortNo", 1) ' Get the value they asked for
             regkey.Close() ' Flushes and then closes the KeyName
-            ComPort = "Com" & Trim(ComPortNo).ToString()
+            ComPort = "Com" & ComPortNo
 
 
             'Preset the Combo Box
@@ -252,7 +247,7 @@ Public Class frmMain
         BurnFile.FileName = ""
         'Get the value from the registry
 
-        RegPath = "Software\\BRIBELIX\\" & Application.ProductName & "\\BurnFile"
+        RegPath = "Software\BRIBELIX\" & Application.ProductName & "\BurnFile"
         regkey = Registry.CurrentUser.OpenSubKey(RegPath, False)
         If Not regkey Is Nothing Then ' Was there an error opening the key?
             ' Defaults to "" when the value is absent.
@@ -291,7 +286,7 @@ Public Class frmMain
 
     Private Sub btnErase_Click(sender As System.Object, e As System.EventArgs) Handles btnErase.Click
         txtErase.Text = ""
-        Dim Resp As Long = MMProg32RPC.EraseChip
+        MMProg32RPC.EraseChip()
         txtErase.Text = "Erased"
     End Sub
 
@@ -336,7 +331,7 @@ Public Class frmMain
 
     Private Sub btnExitProgMode_Click(sender As System.Object, e As System.EventArgs) Handles btnExitProgMode.Click
         'Leaves the Target chip in Run mode running the downloaded program
-        Dim Resp As Long = MMProg32RPC.ExitProgrammingMode
+        MMProg32RPC.ExitProgrammingMode()
         txtExitProgMode.Text = "Target is Now Running Flashed Program"
 
     End Sub
@@ -424,7 +419,7 @@ Public Class frmMain
         If BurnFile.IsLoaded = True Then
             Dim StrtTime As Date
             Dim S As TimeSpan
-            Dim Pass As Integer
+            Dim Pass As Boolean
 
 
             StrtTime = Now

@@ -76,7 +76,7 @@ Public Class UI
 
     ' The key frmMain reads and writes
     Private Shared Sub SetKey(ByVal Key As String, ByVal Name As String, ByVal Value As Object)
-        Dim RegPath As String = "Software\\BRIBELIX\\" & Application.ProductName & "\\" & Key
+        Dim RegPath As String = "Software\BRIBELIX\" & Application.ProductName & "\" & Key
         Registry.CurrentUser.DeleteSubKeyTree(RegPath, False)
         If Value Is Nothing Then Return
         Using K As RegistryKey = Registry.CurrentUser.CreateSubKey(RegPath)
